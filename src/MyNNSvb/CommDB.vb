@@ -2,7 +2,7 @@ Imports System.Data.OracleClient
 Imports System.IO
 Imports System.Xml.Serialization
 
-Namespace MyNNSvb.CommDB
+Namespace Global.MyNNSvb.CommDB
 
     ''' <summary>初期設定ファイル（INI\初期設定.xml）の内容</summary>
     Public Class XmlIni

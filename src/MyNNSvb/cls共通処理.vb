@@ -1,4 +1,4 @@
-Namespace MyNNSvb.cls共通処理
+Namespace Global.MyNNSvb.cls共通処理
 
     ''' <summary>
     ''' 日付管理：締日（0 又は 31 は月末）による月の期間と、期首月による年度の期間を求める。
