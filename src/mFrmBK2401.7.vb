@@ -146,11 +146,11 @@ Partial Public Class mFrmBK2401
             ' step below.
             gblnZAIKO = False
 
-            If .optzaiko.Checked Then
+            If .chk2_1.Checked Then
                 gblnZAIKO = True
             End If
             gbln変動商品_Only = False
-            If CType(.chk変動のみ, CheckBox).Checked Then
+            If CType(.chk2_2, CheckBox).Checked Then
                 gbln変動商品_Only = True
             End If
 
