@@ -446,6 +446,7 @@ Partial Public Class mFrmBK2401
             ' ShowDialog blocks until the print-range dialog closes. Closing this startup form
             ' then ends Application.Run and the program.
             Call .ShowDialog()
+            Me.Enabled = True   'Mono は無効なフォームの Close を無視するため
             Me.Close()
         End With
     End Sub
