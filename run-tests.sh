@@ -10,5 +10,6 @@ if [ "$(sql "SELECT 1 FROM pg_database WHERE datname='bk2401'")" != 1 ]; then
   PGPASSWORD=bk2401 psql -h localhost -U bk2401 -d bk2401 -q -v ON_ERROR_STOP=1 -f src/DB/schema.sql -f src/DB/data.sql
 fi
 dotnet build src
-MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" dotnet test tests/BK2401.Tests 2>&1 | tee /tmp/bk2401-test.log
+# openbox: a window manager, so that focus moves to each dialog as on a desktop
+MONO_IOMAP=all xvfb-run -a -s "-screen 0 1280x1024x24" sh -c 'openbox >/dev/null 2>&1 & dotnet test tests/BK2401.Tests' 2>&1 | tee /tmp/bk2401-test.log
 sed -nE 's/.*Failed: +([0-9]+), Passed: +([0-9]+).*/\2 passed, \1 failed/p' /tmp/bk2401-test.log | tail -1

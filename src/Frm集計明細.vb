@@ -114,7 +114,7 @@ Namespace Frm集計明細
             gblnCancel = True
             '閉じるのは後で（Shown処理中に閉じると次回のShownが出ない）
             Dim intNo As Integer = mint表示No
-            BeginInvoke(New MethodInvoker(Sub() If intNo = mint表示No Then Close()))
+            BeginInvoke(New MethodInvoker(Sub() If intNo = mint表示No Then DialogResult = DialogResult.Cancel))
         End Sub
 
         '*****************************************************************
@@ -129,7 +129,8 @@ Namespace Frm集計明細
                 Console.Error.WriteLine(ex.ToString)
                 gblnCancel = True
             End Try
-            Close()
+            'Close は他のモーダル画面がアクティブだと Mono で無視されるため DialogResult で閉じる
+            DialogResult = If(gblnCancel, DialogResult.Cancel, DialogResult.OK)
         End Sub
 
         Private Sub sub集計_実行()
