@@ -76,8 +76,8 @@ Partial Public Class mFrmRptPrint
                         rptsample.Document.Print(True, True, False)
                     End If
                 End If
-                ' Close does not leave this Sub, so the log line below still runs.
-                Me.Close()
+                ' Closing does not leave this Sub, so the log line below still runs.
+                Me.DialogResult = DialogResult.OK   'Mono は表示前のモーダル画面の Close を無視する
 
                 Call gobjCommDB.psbログ出力("mFrmRptPrint," & _
                                             Replace(Replace(gHeaderTitle, "　", ""), " ", "") & _
@@ -91,7 +91,7 @@ Partial Public Class mFrmRptPrint
                 ' Writes to the file name that subPDFFile_Out obtained earlier through
                 ' pfcCSV_Write_Main.
                 PdfExport1.Export(rptsample.Document, gobjCommDB.mstrCSV_Write_File_Name)
-                Me.Close()
+                Me.DialogResult = DialogResult.OK   'Mono は表示前のモーダル画面の Close を無視する
                 Call gobjCommDB.psbログ出力("mFrmRptPrint," & _
                                             Replace(Replace(gHeaderTitle, "　", ""), " ", "") & _
                                             "ＰＤＦ ,文書管理連番 :" & _
