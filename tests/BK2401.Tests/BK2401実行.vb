@@ -21,6 +21,7 @@ Public Class BK2401実行
                                       .XmlLOG_PATH = mstrDir, .XmlLOG = "BK2401.log", .Xmlプリンター = "NON"}
     Public mlstMsg As New List(Of String)           '表示されたメッセージボックスの文
     Public mqueSave As New Queue(Of String)         '保存先の答え（Nothing はキャンセル）
+    Public mquePrint As New Queue(Of Boolean)       '印刷画面の答え（True は OK、False はキャンセル）
     Public mfncForm As Func(Of Form, Boolean)       'その他の画面への応答（True で応答済み）
     Private ReadOnly mhsh応答済 As New HashSet(Of Form)
     Private mexc As Exception
@@ -101,9 +102,10 @@ Public Class BK2401実行
         End Get
     End Property
 
-    Public Sub sub設定書込()
-        Directory.CreateDirectory(Path.GetDirectoryName(mstr設定File))
-        Using writer As New StreamWriter(mstr設定File, False, System.Text.Encoding.GetEncoding("Shift_JIS"))
+    Public Sub sub設定書込(Optional ByVal strFile As String = Nothing)
+        If strFile Is Nothing Then strFile = mstr設定File
+        Directory.CreateDirectory(Path.GetDirectoryName(strFile))
+        Using writer As New StreamWriter(strFile, False, System.Text.Encoding.GetEncoding("Shift_JIS"))
             Call New XmlSerializer(GetType(XmlIni)).Serialize(writer, m設定)
         End Using
     End Sub
@@ -190,6 +192,10 @@ Public Class BK2401実行
                                 ctls.OfType(Of Button).First(Function(b) b.Text = "Save").PerformClick()
                             End If
                             mhsh応答済.Add(frm)
+                        ElseIf ctls.Any(Function(c) c.Text = "OK") AndAlso mquePrint.Count > 0 Then
+                            Dim strButton As String = If(mquePrint.Dequeue(), "OK", "Cancel")
+                            ctls.OfType(Of Button).First(Function(b) b.Text = strButton).PerformClick()
+                            mhsh応答済.Add(frm)
                         End If
                     Case Else
                         If mfncForm IsNot Nothing AndAlso mfncForm(frm) Then mhsh応答済.Add(frm)
@@ -232,5 +238,6 @@ Public Class BK2401実行
             cnn.Open()
             Call New OracleCommand("DROP DATABASE IF EXISTS " & mstrDB & " WITH (FORCE)", cnn).ExecuteNonQuery()
         End Using
+        Directory.Delete(mstrDir, True)
     End Sub
 End Class
