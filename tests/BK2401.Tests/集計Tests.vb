@@ -25,7 +25,13 @@ Public Class 集計Tests
             実行.sub移動("IDOTZ", 20240413, 51, 1, 100, 1, -1, 0, -1000)        '振替出（符号 -1）
             実行.sub移動("URTZM", 20240420, 3, 1, 100, 1, -2, 0, -2000, -2000)  '売上
             実行.sub移動("URTZM", 20240510, 3, 1, 100, 1, -3, 0, -3000, -3000)  '期間の売上
-            sub取得(実行, "20240501", "20240531")
+            Dim lst進捗 As New List(Of String)
+            sub取得(実行, "20240501", "20240531", Sub(f)
+                                                   Dim pbr As ProgressBar = f.CntFP.Controls.OfType(Of ProgressBar)().First()
+                                                   AddHandler gFrm集計明細.Shown, Sub() lst進捗.Add(pbr.Value & "/" & pbr.Maximum)
+                                               End Sub)
+            '足元の進捗は取得のたびに 12 段階の 3, 4, 5, 9
+            Assert.Equal({"3/12", "4/12", "5/12", "9/12"}, lst進捗)
             Dim dr As DataRow = fnc行(gdtbWork, 1, 100, 1L)
             '10 + 5 - 1 + 1 - 2 = 13 点、10000 + 5000 - 1000 + 1000 - 2000 = 13000
             Assert.Equal({13D, 13000D}, {CDec(dr("SZAI_TA_KOSU")), CDec(dr("SZAI_TA_UKEI"))})
