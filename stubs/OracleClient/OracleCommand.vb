@@ -9,9 +9,6 @@ Namespace System.Data.OracleClient
         Private mcnnMate As OracleConnection
         Private ReadOnly mParameters As New OracleParameterCollection(Me)
 
-        Public Sub New()
-        End Sub
-
         Public Sub New(ByVal cmdText As String, ByVal connection As OracleConnection)
             CommandText = cmdText
             Me.Connection = connection
@@ -73,10 +70,6 @@ Namespace System.Data.OracleClient
             mCommand.mcmdPg.Parameters.AddWithValue(parameterName.TrimStart(":"c), If(value, DBNull.Value))
         End Sub
 
-        Public Sub Clear()
-            mCommand.mcmdPg.Parameters.Clear()
-        End Sub
-
     End Class
 
     Public Class OracleDataReader
@@ -103,10 +96,6 @@ Namespace System.Data.OracleClient
                 Return mrdrPg(i)
             End Get
         End Property
-
-        Public Function IsDBNull(ByVal i As Integer) As Boolean
-            Return mrdrPg.IsDBNull(i)
-        End Function
 
         Public Sub Close()
             mrdrPg.Close()
