@@ -34,6 +34,7 @@ Partial Public Class mFrmBK2401
             gdtbMain.Clear()
             gdtbMainS.Clear()
             gdtbBumonG.Clear()
+            mdecRec_Cnt = Decimal.Zero
 
             '時系列（月次）
             Select Case gintRbnFlag2

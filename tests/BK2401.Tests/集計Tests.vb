@@ -78,20 +78,24 @@ Public Class 集計Tests
     Public Sub 取得を中止すると帳票を出さない()
         Using 実行 As New BK2401実行
             ＣＳＶTests.sub基本データ(実行)
-            Dim bln帳票 As Boolean
+            Dim int帳票 As Integer
+            Dim bln中止 As Boolean
             Dim frm集計 As Frm集計明細.mFrm集計明細 = Nothing
             実行.mfncForm = Function(frm)
-                              If TypeOf frm Is mFrmRptPrint Then bln帳票 = True : frm.Close()
+                              If TypeOf frm Is mFrmRptPrint Then int帳票 += 1 : frm.Close()
                               Return True
                           End Function
+            '行のある取得の後に中止しても、前の件数で帳票を出さない
             実行.Run(Sub(f)
                        BK2401実行.sub期間(f, "20240401", "20240430")
                        frm集計 = gFrm集計明細
-                       AddHandler frm集計.Shown, Sub() frm集計.btn中止.PerformClick()
+                       AddHandler frm集計.Shown, Sub() If bln中止 Then frm集計.btn中止.PerformClick()
+                       BK2401実行.subKey(f, Keys.F5)
+                       bln中止 = True
                        BK2401実行.subKey(f, Keys.F5)
                    End Sub)
             Assert.True(frm集計.gblnCancel)
-            Assert.False(bln帳票)
+            Assert.Equal(1, int帳票)
             Assert.Equal(0, gdtbMain.Rows.Count)
         End Using
     End Sub
