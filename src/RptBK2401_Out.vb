@@ -140,7 +140,7 @@ Public Class RptBK2401_Out
         If gintRbn3_Type >= 1 And gintRbn3_Type <= 3 Then
             Dim s As String = mstr単位(3 - gintRbn3_Type)
             Dim dec平均 As Decimal = (CDec(r("SZAI_TA" & s)) + CDec(r("EZAI_TY" & s))) / 2
-            Dim dec売 As Decimal = CDec(r("URIALL" & s))
+            Dim dec売 As Decimal = fnc値(r, 7, 3 - gintRbn3_Type)
             If dec平均 >= 1 And dec売 >= 1 Then mtxt単(4).Text = Format(dec売 / dec平均, "#0.00")
         End If
         Return True

@@ -290,7 +290,7 @@ Partial Public Class mFrmBK2401
                 Case 1
                     dcm期首在庫 = CDec(iRow("SZAI_TA_UKEI"))
                     dcmAVE在庫 = CDec(iRow("EZAI_TY_UKEI"))
-                    dcm売上計 = CDec(iRow("URIALL_UKEI"))
+                    dcm売上計 = CDec(iRow("URIALL_URKEI"))
 
                 Case 2
                     dcm期首在庫 = CDec(iRow("SZAI_TA_DKEI"))

@@ -3,7 +3,7 @@ Imports AR = DataDynamics.ActiveReports
 ''' <summary>帳票：F5 プレビュー（F1・終了ツールで閉じる、F9・印刷ツールで印刷）、F6 即印字、F7 ＰＤＦ。</summary>
 Public Class 帳票Tests
 
-    ''' <summary>基本データで期間 4 月を指定して key を押し、足元の表示を返す。印刷は mstrDir\spool へ（環境変数は元に戻す）。</summary>
+    ''' <summary>基本データで期間 4 月と回転数の売価を指定して key を押し、足元の表示を返す。印刷は mstrDir\spool へ（環境変数は元に戻す）。</summary>
     Private Shared Function fnc実行(ByVal 実行 As BK2401実行, ByVal key As Keys) As String
         ＣＳＶTests.sub基本データ(実行)
         Dim str表示 As String = ""
@@ -12,6 +12,7 @@ Public Class 帳票Tests
         Try
             実行.Run(Sub(f)
                        BK2401実行.sub期間(f, "20240401", "20240430")
+                       f.rbn3_1.Checked = True
                        BK2401実行.subKey(f, key)
                        str表示 = BK2401実行.fnc表示文字(f.CntFP)
                    End Sub)
@@ -57,7 +58,7 @@ Public Class 帳票Tests
                                          BK2401実行.subKey(fncViewer(frm), Keys.F1)
                                      End Sub)
             fnc実行(実行, Keys.F5)
-            For Each str As String In {"ブラウス", "6500", "1300", "5200", "10400", "50.00", "店舗合計"}
+            For Each str As String In {"ブラウス", "6500", "1300", "5200", "10400", "50.00", "0.20", "店舗合計"}
                 Assert.Contains(str, str頁)
             Next
             Assert.Contains("プレビュー", fncログ(実行))
