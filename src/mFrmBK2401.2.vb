@@ -65,6 +65,7 @@ Partial Public Class mFrmBK2401
                     If mdecRec_Cnt > 0 Then
                         gintPrintType = 1
                         frmPrint.ShowDialog()
+                        frmPrint.Dispose()
                         frmPrint = Nothing
                     End If
                 End If
@@ -74,6 +75,7 @@ Partial Public Class mFrmBK2401
                     If mdecRec_Cnt > 0 Then
                         gintPrintType = 2
                         frmPrint.ShowDialog()
+                        frmPrint.Dispose()
                         frmPrint = Nothing
                     End If
                 End If
@@ -91,6 +93,7 @@ Partial Public Class mFrmBK2401
                         If wkInt_排他中 = 0 Then
                             gintPrintType = 3
                             frmPrint.ShowDialog()
+                            frmPrint.Dispose()
                             frmPrint = Nothing
                         End If
                     Else
