@@ -20,7 +20,7 @@ Partial Class FrmBK2401_設定
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.CntFP = New cntFkeyPanel86.cntFkeyPanel86()
-        Me.CntHP = New cntHaedPanel86.cntHeadPanel86()
+        Me.CntHP = New cntHeadPanel86.cntHeadPanel86()
         Me.SuspendLayout()
         '
         'CntFP
@@ -53,5 +53,5 @@ Partial Class FrmBK2401_設定
 
     End Sub
     Friend WithEvents CntFP As cntFkeyPanel86.cntFkeyPanel86
-    Friend WithEvents CntHP As cntHaedPanel86.cntHeadPanel86
+    Friend WithEvents CntHP As cntHeadPanel86.cntHeadPanel86
 End Class

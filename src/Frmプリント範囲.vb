@@ -24,7 +24,7 @@ Public Class Frmプリント範囲
     Public gudt項目Data() As udt項目Data
 
     Friend WithEvents CntFP As New cntFkeyPanel86.cntFkeyPanel86
-    Friend CntHP As New cntHaedPanel86.cntHeadPanel86
+    Friend CntHP As New cntHeadPanel86.cntHeadPanel86
 
     '範囲入力（添字は gudt項目Data の項目番号）
     Friend txt店舗From, txt店舗To, txt年月From, txt年月To, txt日付From, txt日付To, txt大分類From, txt大分類To,

@@ -116,7 +116,7 @@ Public Module ModBK2401_Main
     End Structure
 
     Public Structure udtCommandData
-        Dim mstrConnand As String
+        Dim mstrCommand As String
     End Structure
 
     Public gudt項目Data(23) As udt項目Data
@@ -133,7 +133,7 @@ Public Module ModBK2401_Main
     Public gintIni端末 As Integer
     Public gstrIni端末名称 As String = ""
     Public glngIni担当者 As Long
-    Public gintInt複数起動 As Integer
+    Public gintIni複数起動 As Integer
     Public gstrIniオラクル As String = ""
     Public gstrIniCSV_READ_PATH As String = ""
     Public gstrIniCSV_READ_PATHLast As String = ""

@@ -1,4 +1,4 @@
-Namespace cntHaedPanel86
+Namespace cntHeadPanel86
     ''' <summary>ヘッダー：0 タイトル、1 会社名、2 バージョン、3～10 店舗・端末・担当者等、11 プリンター</summary>
     Public Class cntHeadPanel86
         Inherits UserControl

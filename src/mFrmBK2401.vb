@@ -218,7 +218,7 @@ Partial Public Class mFrmBK2401
         gintIni端末 = gobjCommDB.Xml初期設定.Xml端末
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者
-        gintInt複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
+        gintIni複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
 
         'TAG領域
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
@@ -458,40 +458,40 @@ Partial Public Class mFrmBK2401
     ''' </summary>
     Private Sub subCommand_処理()
 
-        Dim int As Integer
+        Dim intNo As Integer
         With gFrmプリント範囲
 
-            int = 2
-            If .gudtラジオボックス項目Data(int).mintFlag = 1 Then
+            intNo = 2
+            If .gudtラジオボックス項目Data(intNo).mintFlag = 1 Then
                 ' A string compared with Nothing using = is also True when it is empty, so a
                 ' missing or blank command value selects option 6.
-                If gudtCommandData(1).mstrConnand = Nothing Then
-                    .gudtラジオボックス項目Data(int).mblnchkNm6_Chk = True
+                If gudtCommandData(1).mstrCommand = Nothing Then
+                    .gudtラジオボックス項目Data(intNo).mblnchkNm6_Chk = True
                 Else
-                    If IsNumeric(gudtCommandData(1).mstrConnand) = False Then
-                        .gudtラジオボックス項目Data(int).mblnchkNm6_Chk = True
+                    If IsNumeric(gudtCommandData(1).mstrCommand) = False Then
+                        .gudtラジオボックス項目Data(intNo).mblnchkNm6_Chk = True
                     Else
-                        If CInt(gudtCommandData(1).mstrConnand) = 0 Then
-                            .gudtラジオボックス項目Data(int).mblnchkNm6_Chk = True
+                        If CInt(gudtCommandData(1).mstrCommand) = 0 Then
+                            .gudtラジオボックス項目Data(intNo).mblnchkNm6_Chk = True
                         Else
                             ' CInt rounds numeric text to even, so "2.5" selects option 2 and
                             ' "3.5" option 4; a numeric value beyond the Integer range makes CInt
                             ' throw here.
-                            Select Case CInt(gudtCommandData(1).mstrConnand)
+                            Select Case CInt(gudtCommandData(1).mstrCommand)
                                 Case 1
-                                    .gudtラジオボックス項目Data(int).mblnchkNm1_Chk = True
+                                    .gudtラジオボックス項目Data(intNo).mblnchkNm1_Chk = True
                                 Case 2
-                                    .gudtラジオボックス項目Data(int).mblnchkNm2_Chk = True
+                                    .gudtラジオボックス項目Data(intNo).mblnchkNm2_Chk = True
                                 Case 3
-                                    .gudtラジオボックス項目Data(int).mblnchkNm3_Chk = True
+                                    .gudtラジオボックス項目Data(intNo).mblnchkNm3_Chk = True
                                 Case 4
-                                    .gudtラジオボックス項目Data(int).mblnchkNm4_Chk = True
+                                    .gudtラジオボックス項目Data(intNo).mblnchkNm4_Chk = True
                                 Case 5
-                                    .gudtラジオボックス項目Data(int).mblnchkNm5_Chk = True
+                                    .gudtラジオボックス項目Data(intNo).mblnchkNm5_Chk = True
                                 Case 6
-                                    .gudtラジオボックス項目Data(int).mblnchkNm6_Chk = True
+                                    .gudtラジオボックス項目Data(intNo).mblnchkNm6_Chk = True
                                 Case Else
-                                    .gudtラジオボックス項目Data(int).mblnchkNm6_Chk = True
+                                    .gudtラジオボックス項目Data(intNo).mblnchkNm6_Chk = True
                             End Select
                         End If
                     End If

@@ -10,7 +10,7 @@ Partial Public Class mFrmBK2401
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
 
         Dim frmPrint As New mFrmRptPrint
-        Dim wkInt_排他中 As Integer
+        Dim intPDF_Status As Integer
         ' Clears the progress bar and message before any action.
         ModBK2401_Main.gFrmプリント範囲.CntFP.mcntFPintPbar(1) = 0
         ModBK2401_Main.gFrmプリント範囲.CntFP.cntsubFP_Disp(6)
@@ -88,9 +88,9 @@ Partial Public Class mFrmBK2401
                             gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
                         End If
                         gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
-                        wkInt_排他中 = subPDFFile_Out()
+                        intPDF_Status = subPDFFile_Out()
                         ' The report form opens only when subPDFFile_Out returns 0.
-                        If wkInt_排他中 = 0 Then
+                        If intPDF_Status = 0 Then
                             gintPrintType = 3
                             frmPrint.ShowDialog()
                             frmPrint.Dispose()

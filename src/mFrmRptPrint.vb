@@ -18,7 +18,7 @@ Partial Public Class mFrmRptPrint
         ' The date and the document sequence must be fetched first, because every log line below
         ' includes mintPrintSEQ_999.
         Call gobjCommDB.pfcGetSysdate()
-        Call gobjCommDB.pfcGetRrinrSEQ_999()
+        Call gobjCommDB.pfcGetPrintSEQ_999()
 
 
         Select Case gintPrintType

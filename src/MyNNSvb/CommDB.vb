@@ -114,7 +114,7 @@ Namespace Global.MyNNSvb.CommDB
             End Using
         End Sub
 
-        Public Sub pfcGetRrinrSEQ_999()
+        Public Sub pfcGetPrintSEQ_999()
             mintPrintSEQ_999 = New OracleCommand("SELECT NEXTVAL('SEQ_PRINT_999')", mcnnMate).ExecuteScalar()
         End Sub
 
