@@ -16,9 +16,9 @@ Partial Public Class mFrmBK2401
             blnRetValue = True
 
             '内部変数変換
-            .CntFP.mcntFPintPbar(0) = CInt(12)
+            .CntFP.mcntFPintPbar(0) = 12
             ' The bar steps from 1 up to the 12 set above, one step per stage.
-            .CntFP.mcntFPintPbar(1) = CInt(1)
+            .CntFP.mcntFPintPbar(1) = 1
             .CntFP.cntsubFP_Disp(6)
             With gobjCommDB
                 If .FncGET_MSG(37, 37) Then gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
@@ -42,8 +42,8 @@ Partial Public Class mFrmBK2401
                     ' Slashes are removed before conversion, so "2024/04/15" becomes 20240415.
                     ' Text that is not a plain date makes CInt throw. In the monthly case both
                     ' start and end come from the From box.
-                    gobj日付管理.mintStartDate = CInt(Replace(CType(.txt日付From, TextBox).Text, "/", "", 1))
-                    gobj日付管理.mintEndDate = CInt(Replace(CType(.txt日付From, TextBox).Text, "/", "", 1))
+                    gobj日付管理.mintStartDate = CInt(Replace(.txt日付From.Text, "/", "", 1))
+                    gobj日付管理.mintEndDate = CInt(Replace(.txt日付From.Text, "/", "", 1))
                     gobj日付管理.Fnc日付範囲取得()
                     gobj日付管理.Fnc年月範囲取得()
                     gintDateSK = gobj日付管理.mintStart年日付
@@ -51,8 +51,8 @@ Partial Public Class mFrmBK2401
                     gintDateE = gobj日付管理.mintEnd月日付
                     '時系列（年次）
                 Case 5
-                    gobj日付管理.mintStartDate = CInt(Replace(CType(.txt日付From, TextBox).Text, "/", "", 1))
-                    gobj日付管理.mintEndDate = CInt(Replace(CType(.txt日付From, TextBox).Text, "/", "", 1))
+                    gobj日付管理.mintStartDate = CInt(Replace(.txt日付From.Text, "/", "", 1))
+                    gobj日付管理.mintEndDate = CInt(Replace(.txt日付From.Text, "/", "", 1))
                     gobj日付管理.Fnc日付範囲取得()
                     gobj日付管理.Fnc年月範囲取得()
                     gintDateSK = gobj日付管理.mintStart年日付
@@ -62,16 +62,16 @@ Partial Public Class mFrmBK2401
                 Case 6
                     ' In the daily case only the end date comes from the To box, and gintDateSK
                     ' still comes from the range lookup.
-                    gintDateS = CInt(Replace(CType(.txt日付From, TextBox).Text, "/", "", 1))
+                    gintDateS = CInt(Replace(.txt日付From.Text, "/", "", 1))
                     gobj日付管理.mintStartDate = gintDateS
                     gobj日付管理.mintEndDate = gintDateS
                     gobj日付管理.Fnc日付範囲取得()
                     gobj日付管理.Fnc年月範囲取得()
                     gintDateSK = gobj日付管理.mintStart年日付
-                    gintDateE = CInt(Replace(CType(.txt日付To, TextBox).Text, "/", "", 1))
+                    gintDateE = CInt(Replace(.txt日付To.Text, "/", "", 1))
             End Select
             'ﾌﾟﾛｸﾞﾚｽﾊﾞｰ編集
-            .CntFP.mcntFPintPbar(1) = CInt(2)
+            .CntFP.mcntFPintPbar(1) = 2
             .CntFP.cntsubFP_Disp(6)
             '部門別
             If gudt項目Data(0).mintFlag = 1 Then
@@ -84,8 +84,8 @@ Partial Public Class mFrmBK2401
                             gdtbMain, _
                             gblnItemTenpo, _
                             gblnAllTenpo, _
-                            CInt(CType(.txt店舗From, TextBox).Text), _
-                            CInt(CType(.txt店舗To, TextBox).Text), _
+                            CInt(.txt店舗From.Text), _
+                            CInt(.txt店舗To.Text), _
                             0, 9999 _
                             )
                 Else
@@ -93,8 +93,8 @@ Partial Public Class mFrmBK2401
                             gdtbMain, _
                             gblnItemTenpo, _
                             gblnAllTenpo, _
-                            CInt(CType(.txt店舗From, TextBox).Text), _
-                            CInt(CType(.txt店舗From, TextBox).Text), _
+                            CInt(.txt店舗From.Text), _
+                            CInt(.txt店舗From.Text), _
                             0, 9999 _
                             )
                 End If
@@ -108,38 +108,38 @@ Partial Public Class mFrmBK2401
                            gdtbMain, _
                            gblnItemTenpo, _
                            gblnAllTenpo, _
-                           CInt(CType(.txt店舗From, TextBox).Text), _
-                           CInt(CType(.txt店舗To, TextBox).Text), _
-                           CInt(CType(.txt部門From, TextBox).Text), _
-                           CInt(CType(.txt部門To, TextBox).Text) _
+                           CInt(.txt店舗From.Text), _
+                           CInt(.txt店舗To.Text), _
+                           CInt(.txt部門From.Text), _
+                           CInt(.txt部門To.Text) _
                            )
                 Else
                     gobjBumon.FncBUMON_DataTable_Get_A( _
                     gdtbMain, _
                     gblnItemTenpo, _
                     gblnAllTenpo, _
-                    CInt(CType(.txt店舗From, TextBox).Text), _
-                    CInt(CType(.txt店舗From, TextBox).Text), _
-                    CInt(CType(.txt部門From, TextBox).Text), _
-                    CInt(CType(.txt部門To, TextBox).Text) _
+                    CInt(.txt店舗From.Text), _
+                    CInt(.txt店舗From.Text), _
+                    CInt(.txt部門From.Text), _
+                    CInt(.txt部門To.Text) _
                     )
                 End If
             End If
             '期首在庫取得
             If blnRetValue Then
-                .CntFP.mcntFPintPbar(1) = CInt(3)
+                .CntFP.mcntFPintPbar(1) = 3
                 .CntFP.cntsubFP_Disp(6)
                 blnRetValue = Fnc期首在庫取得()
             End If
             '初期データ
             If blnRetValue Then
-                .CntFP.mcntFPintPbar(1) = CInt(4)
+                .CntFP.mcntFPintPbar(1) = 4
                 .CntFP.cntsubFP_Disp(6)
                 blnRetValue = Fnc初期データ取得()
             End If
             '期間データ取得
             If blnRetValue Then
-                .CntFP.mcntFPintPbar(1) = CInt(5)
+                .CntFP.mcntFPintPbar(1) = 5
                 .CntFP.cntsubFP_Disp(6)
                 blnRetValue = Fnc期間データ取得()
             End If
@@ -151,37 +151,37 @@ Partial Public Class mFrmBK2401
                 gblnZAIKO = True
             End If
             gbln変動商品_Only = False
-            If CType(.chk2_2, CheckBox).Checked Then
+            If .chk2_2.Checked Then
                 gbln変動商品_Only = True
             End If
 
             '部門getAdd
             If blnRetValue Then
-                .CntFP.mcntFPintPbar(1) = CInt(6)
+                .CntFP.mcntFPintPbar(1) = 6
                 .CntFP.cntsubFP_Disp(6)
                 blnRetValue = Fnc部門原価率()
             End If
             '各評価額算出
             If blnRetValue Then
-                .CntFP.mcntFPintPbar(1) = CInt(7)
+                .CntFP.mcntFPintPbar(1) = 7
                 .CntFP.cntsubFP_Disp(6)
                 blnRetValue = Fnc売価還元処理()
             End If
             '総括表作成
             If blnRetValue Then
-                .CntFP.mcntFPintPbar(1) = CInt(8)
+                .CntFP.mcntFPintPbar(1) = 8
                 .CntFP.cntsubFP_Disp(6)
                 blnRetValue = FncWork_To_MainA()
             End If
             '在庫予算の関連取得
             If blnRetValue Then
-                .CntFP.mcntFPintPbar(1) = CInt(9)
+                .CntFP.mcntFPintPbar(1) = 9
                 .CntFP.cntsubFP_Disp(6)
                 blnRetValue = Fnc在庫予算取得()
             End If
             '統計取得ありの場合在庫数0のデータを削除する
             If blnRetValue Then
-                .CntFP.mcntFPintPbar(1) = CInt(10)
+                .CntFP.mcntFPintPbar(1) = 10
                 .CntFP.cntsubFP_Disp(6)
                 Dim i As Integer
                 Dim R As DataRow
@@ -223,7 +223,7 @@ Partial Public Class mFrmBK2401
 
             '並び替え
             If blnRetValue Then
-                .CntFP.mcntFPintPbar(1) = CInt(11)
+                .CntFP.mcntFPintPbar(1) = 11
                 .CntFP.cntsubFP_Disp(6)
                 ' The view is sorted by TENPO, DBNRI, BUNRI, BUMON ascending, and its rows are
                 ' copied into an empty clone so the table itself holds them in that order;
@@ -240,12 +240,12 @@ Partial Public Class mFrmBK2401
                 gdtbMain.Clear()
                 gdtbMain = tbl
 
-                .CntFP.mcntFPintPbar(1) = CInt(12)
+                .CntFP.mcntFPintPbar(1) = 12
                 .CntFP.cntsubFP_Disp(6)
                 .CntFP.mcntFPstrMsg = ""
                 .CntFP.cntsubFP_Disp(5)
                 '*****MSGBOX表示用件数取得*****
-                mdecRec_Cnt = CDec(gdtbMain.Rows.Count)
+                mdecRec_Cnt = gdtbMain.Rows.Count
 
                 If mdecRec_Cnt = 0 Then
                     With gobjCommDB
@@ -253,18 +253,18 @@ Partial Public Class mFrmBK2401
                     End With
                     ' Focus goes back to the store From box when it can be edited, and to the date
                     ' box otherwise.
-                    If CType(.txt店舗From, TextBox).Enabled Then
-                        CType(.txt店舗From, TextBox).Focus()
+                    If .txt店舗From.Enabled Then
+                        .txt店舗From.Focus()
                     Else
-                        CType(.txt日付From, TextBox).Focus()
+                        .txt日付From.Focus()
                     End If
 
-                    .CntFP.mcntFPintPbar(1) = CInt(0)
+                    .CntFP.mcntFPintPbar(1) = 0
                     .CntFP.cntsubFP_Disp(6)
                 End If
             End If
             '変数の初期化
-            .CntFP.mcntFPintPbar(1) = CInt(0)
+            .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
             .CntFP.mcntFPstrMsg = ""
             .CntFP.cntsubFP_Disp(5)

@@ -78,7 +78,7 @@ Partial Public Class mFrmBK2401
             .mintBUMON_Free_MAX = 0
             .mblnBumonFree = True
 
-            For intLoopCnt = 0 To CInt(intMax - 1)
+            For intLoopCnt = 0 To intMax - 1
                 ' Selection order is kept. With flags True, False, True and codes 10, 20, 30, the
                 ' result is {10, 30} with a count of 2.
                 If gFrmプリント範囲.gFrm部門選択.mudtBUMON_SET(intLoopCnt).blnBSEL = True Then
@@ -123,7 +123,7 @@ Partial Public Class mFrmBK2401
             .mintSIIRE_Free_MAX = 0
             .mblnSiireFree = True
 
-            For intLoopCnt = 0 To CInt(intMax - 1)
+            For intLoopCnt = 0 To intMax - 1
                 If gFrmプリント範囲.gFrm仕入選択.mudtSiire_SET(intLoopCnt).blnSEL = True Then
                     intLoopCnt2 = intLoopCnt2 + 1
                     .mintSIIRE_Free_MAX = intLoopCnt2 + 1
@@ -166,7 +166,7 @@ Partial Public Class mFrmBK2401
             .mintMAKER_Free_MAX = 0
             .mblnMakerFree = True
 
-            For intLoopCnt = 0 To CInt(intMax - 1)
+            For intLoopCnt = 0 To intMax - 1
                 If gFrmプリント範囲.gFrmメーカー選択.mudtmaker_SET(intLoopCnt).blnSEL = True Then
                     intLoopCnt2 = intLoopCnt2 + 1
                     .mintMAKER_Free_MAX = intLoopCnt2 + 1
@@ -209,7 +209,7 @@ Partial Public Class mFrmBK2401
             .mintKISETU_Free_MAX = 0
             .mblnKisetuFree = True
 
-            For intLoopCnt = 0 To CInt(intMax - 1)
+            For intLoopCnt = 0 To intMax - 1
                 If gFrmプリント範囲.gFrm季節選択.mudtKISETU_SET(intLoopCnt).blnSEL = True Then
                     intLoopCnt2 = intLoopCnt2 + 1
                     .mintKISETU_Free_MAX = intLoopCnt2 + 1

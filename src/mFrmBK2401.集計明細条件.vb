@@ -176,7 +176,7 @@ Partial Public Class mFrmBK2401
                     ' From 0 with To at or above 99999 covers every store, so no store
                     ' condition is set. Both boxes must hold numeric text here, as CLng raises
                     ' on anything else.
-                    If CLng(CType(gFrmプリント範囲.txt店舗From, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txt店舗To, TextBox).Text) >= 99999 Then
+                    If CLng(gFrmプリント範囲.txt店舗From.Text) = 0 And CLng(gFrmプリント範囲.txt店舗To.Text) >= 99999 Then
                         'どちらも未入力、または全てが入力された場合指定なしとする
                         cFrm.gPara基本(3).blnWhereFlag = False
 
@@ -184,8 +184,8 @@ Partial Public Class mFrmBK2401
                         cFrm.gPara基本(3).blnWhereFlag = True
 
                         '店コード 
-                        cFrm.gPara基本(3).lngFrom = CType(gFrmプリント範囲.txt店舗From, TextBox).Text
-                        cFrm.gPara基本(3).lngTo = CType(gFrmプリント範囲.txt店舗To, TextBox).Text
+                        cFrm.gPara基本(3).lngFrom = gFrmプリント範囲.txt店舗From.Text
+                        cFrm.gPara基本(3).lngTo = gFrmプリント範囲.txt店舗To.Text
 
                     End If
                 End If
@@ -204,7 +204,7 @@ Partial Public Class mFrmBK2401
             ' Each range below follows the same rule. From 0 with To at or above the field's
             ' maximum (9999 here) leaves the filter off, so 0 to 9999 sets nothing while 0 to
             ' 500 filters codes 0 through 500.
-            If CLng(CType(gFrmプリント範囲.txt大分類From, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txt大分類To, TextBox).Text) >= 9999 Then
+            If CLng(gFrmプリント範囲.txt大分類From.Text) = 0 And CLng(gFrmプリント範囲.txt大分類To.Text) >= 9999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
@@ -212,11 +212,11 @@ Partial Public Class mFrmBK2401
                 ' Without a To box (mintToTxtFlag not 1) the From value is used for both ends,
                 ' so the filter matches that one code.
                 If gudt項目Data(4).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(4).lngFrom = CType(gFrmプリント範囲.txt大分類From, TextBox).Text
-                    cFrm.gPara基本(4).lngTo = CType(gFrmプリント範囲.txt大分類To, TextBox).Text
+                    cFrm.gPara基本(4).lngFrom = gFrmプリント範囲.txt大分類From.Text
+                    cFrm.gPara基本(4).lngTo = gFrmプリント範囲.txt大分類To.Text
                 Else
-                    cFrm.gPara基本(4).lngFrom = CType(gFrmプリント範囲.txt大分類From, TextBox).Text
-                    cFrm.gPara基本(4).lngTo = CType(gFrmプリント範囲.txt大分類From, TextBox).Text
+                    cFrm.gPara基本(4).lngFrom = gFrmプリント範囲.txt大分類From.Text
+                    cFrm.gPara基本(4).lngTo = gFrmプリント範囲.txt大分類From.Text
 
                 End If
             End If
@@ -224,17 +224,17 @@ Partial Public Class mFrmBK2401
         '-----------------------------------------------------------------------
         '⑦　商品中分類　一般コメント　③
         If gudt項目Data(5).mintFlag = 1 Then
-            If CLng(CType(gFrmプリント範囲.txt分類From, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txt分類To, TextBox).Text) >= 9999 Then
+            If CLng(gFrmプリント範囲.txt分類From.Text) = 0 And CLng(gFrmプリント範囲.txt分類To.Text) >= 9999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
                 cFrm.gPara基本(5).blnWhereFlag = True
                 If gudt項目Data(5).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(5).lngFrom = CType(gFrmプリント範囲.txt分類From, TextBox).Text
-                    cFrm.gPara基本(5).lngTo = CType(gFrmプリント範囲.txt分類To, TextBox).Text
+                    cFrm.gPara基本(5).lngFrom = gFrmプリント範囲.txt分類From.Text
+                    cFrm.gPara基本(5).lngTo = gFrmプリント範囲.txt分類To.Text
                 Else
-                    cFrm.gPara基本(5).lngFrom = CType(gFrmプリント範囲.txt分類From, TextBox).Text
-                    cFrm.gPara基本(5).lngTo = CType(gFrmプリント範囲.txt分類From, TextBox).Text
+                    cFrm.gPara基本(5).lngFrom = gFrmプリント範囲.txt分類From.Text
+                    cFrm.gPara基本(5).lngTo = gFrmプリント範囲.txt分類From.Text
 
                 End If
             End If
@@ -251,17 +251,17 @@ Partial Public Class mFrmBK2401
                 Call sub部門_範囲_To_集計()
 
             Else
-                If CLng(CType(gFrmプリント範囲.txt部門From, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txt部門To, TextBox).Text) >= 9999 Then
+                If CLng(gFrmプリント範囲.txt部門From.Text) = 0 And CLng(gFrmプリント範囲.txt部門To.Text) >= 9999 Then
                     'どちらも未入力、または全てが入力された場合指定なしとする
 
                 Else
                     cFrm.gPara基本(6).blnWhereFlag = True 'あり
                     If gudt項目Data(6).mintToTxtFlag = 1 Then 'ToTextあり
-                        cFrm.gPara基本(6).lngFrom = CType(gFrmプリント範囲.txt部門From, TextBox).Text
-                        cFrm.gPara基本(6).lngTo = CType(gFrmプリント範囲.txt部門To, TextBox).Text
+                        cFrm.gPara基本(6).lngFrom = gFrmプリント範囲.txt部門From.Text
+                        cFrm.gPara基本(6).lngTo = gFrmプリント範囲.txt部門To.Text
                     Else
-                        cFrm.gPara基本(6).lngFrom = CType(gFrmプリント範囲.txt部門From, TextBox).Text
-                        cFrm.gPara基本(6).lngTo = CType(gFrmプリント範囲.txt部門From, TextBox).Text
+                        cFrm.gPara基本(6).lngFrom = gFrmプリント範囲.txt部門From.Text
+                        cFrm.gPara基本(6).lngTo = gFrmプリント範囲.txt部門From.Text
 
                     End If
                 End If
@@ -274,17 +274,17 @@ Partial Public Class mFrmBK2401
                 Call sub仕入先_範囲_To_集計()
 
             Else
-                If CLng(CType(gFrmプリント範囲.txt仕入先From, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txt仕入先To, TextBox).Text) >= 999999 Then
+                If CLng(gFrmプリント範囲.txt仕入先From.Text) = 0 And CLng(gFrmプリント範囲.txt仕入先To.Text) >= 999999 Then
                     'どちらも未入力、または全てが入力された場合指定なしとする
 
                 Else
                     cFrm.gPara基本(7).blnWhereFlag = True
                     If gudt項目Data(7).mintToTxtFlag = 1 Then
-                        cFrm.gPara基本(7).lngFrom = CType(gFrmプリント範囲.txt仕入先From, TextBox).Text
-                        cFrm.gPara基本(7).lngTo = CType(gFrmプリント範囲.txt仕入先To, TextBox).Text
+                        cFrm.gPara基本(7).lngFrom = gFrmプリント範囲.txt仕入先From.Text
+                        cFrm.gPara基本(7).lngTo = gFrmプリント範囲.txt仕入先To.Text
                     Else
-                        cFrm.gPara基本(7).lngFrom = CType(gFrmプリント範囲.txt仕入先From, TextBox).Text
-                        cFrm.gPara基本(7).lngTo = CType(gFrmプリント範囲.txt仕入先From, TextBox).Text
+                        cFrm.gPara基本(7).lngFrom = gFrmプリント範囲.txt仕入先From.Text
+                        cFrm.gPara基本(7).lngTo = gFrmプリント範囲.txt仕入先From.Text
 
                     End If
                 End If
@@ -297,17 +297,17 @@ Partial Public Class mFrmBK2401
                 Call subメーカー_範囲_To_集計()
 
             Else
-                If CLng(CType(gFrmプリント範囲.txtメーカーFrom, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txtメーカーTo, TextBox).Text) >= 999999999 Then
+                If CLng(gFrmプリント範囲.txtメーカーFrom.Text) = 0 And CLng(gFrmプリント範囲.txtメーカーTo.Text) >= 999999999 Then
                     'どちらも未入力、または全てが入力された場合指定なしとする
 
                 Else
                     cFrm.gPara基本(8).blnWhereFlag = True
                     If gudt項目Data(8).mintToTxtFlag = 1 Then
-                        cFrm.gPara基本(8).lngFrom = CType(gFrmプリント範囲.txtメーカーFrom, TextBox).Text
-                        cFrm.gPara基本(8).lngTo = CType(gFrmプリント範囲.txtメーカーTo, TextBox).Text
+                        cFrm.gPara基本(8).lngFrom = gFrmプリント範囲.txtメーカーFrom.Text
+                        cFrm.gPara基本(8).lngTo = gFrmプリント範囲.txtメーカーTo.Text
                     Else
-                        cFrm.gPara基本(8).lngFrom = CType(gFrmプリント範囲.txtメーカーFrom, TextBox).Text
-                        cFrm.gPara基本(8).lngTo = CType(gFrmプリント範囲.txtメーカーFrom, TextBox).Text
+                        cFrm.gPara基本(8).lngFrom = gFrmプリント範囲.txtメーカーFrom.Text
+                        cFrm.gPara基本(8).lngTo = gFrmプリント範囲.txtメーカーFrom.Text
 
                     End If
                 End If
@@ -318,7 +318,7 @@ Partial Public Class mFrmBK2401
         '-----------------------------------------------------------------------
         '⑩　クラスコード　一般コメント　②
         If gudt項目Data(12).mintFlag = 1 Then
-            If CLng(CType(gFrmプリント範囲.txtクラスFrom, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txtクラスTo, TextBox).Text) >= 9999 Then
+            If CLng(gFrmプリント範囲.txtクラスFrom.Text) = 0 And CLng(gFrmプリント範囲.txtクラスTo.Text) >= 9999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
@@ -327,11 +327,11 @@ Partial Public Class mFrmBK2401
                 ' fill 26 to 29. Keep each pair together when editing.
                 cFrm.gPara基本(9).blnWhereFlag = True
                 If gudt項目Data(12).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(9).lngFrom = CType(gFrmプリント範囲.txtクラスFrom, TextBox).Text
-                    cFrm.gPara基本(9).lngTo = CType(gFrmプリント範囲.txtクラスTo, TextBox).Text
+                    cFrm.gPara基本(9).lngFrom = gFrmプリント範囲.txtクラスFrom.Text
+                    cFrm.gPara基本(9).lngTo = gFrmプリント範囲.txtクラスTo.Text
                 Else
-                    cFrm.gPara基本(9).lngFrom = CType(gFrmプリント範囲.txtクラスFrom, TextBox).Text
-                    cFrm.gPara基本(9).lngTo = CType(gFrmプリント範囲.txtクラスFrom, TextBox).Text
+                    cFrm.gPara基本(9).lngFrom = gFrmプリント範囲.txtクラスFrom.Text
+                    cFrm.gPara基本(9).lngTo = gFrmプリント範囲.txtクラスFrom.Text
 
                 End If
             End If
@@ -342,17 +342,17 @@ Partial Public Class mFrmBK2401
         If gudt項目Data(9).mintFlag <> 0 Then
             ' Product, staff and customer codes reach 13 digits, beyond Integer, so the check
             ' goes through Long with CLng.
-            If CLng(CType(gFrmプリント範囲.txt商品From, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txt商品To, TextBox).Text) >= 9999999999999 Then
+            If CLng(gFrmプリント範囲.txt商品From.Text) = 0 And CLng(gFrmプリント範囲.txt商品To.Text) >= 9999999999999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
                 cFrm.gPara基本(10).blnWhereFlag = True
                 If gudt項目Data(9).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(10).lngFrom = CType(gFrmプリント範囲.txt商品From, TextBox).Text
-                    cFrm.gPara基本(10).lngTo = CType(gFrmプリント範囲.txt商品To, TextBox).Text
+                    cFrm.gPara基本(10).lngFrom = gFrmプリント範囲.txt商品From.Text
+                    cFrm.gPara基本(10).lngTo = gFrmプリント範囲.txt商品To.Text
                 Else
-                    cFrm.gPara基本(10).lngFrom = CType(gFrmプリント範囲.txt商品From, TextBox).Text
-                    cFrm.gPara基本(10).lngTo = CType(gFrmプリント範囲.txt商品From, TextBox).Text
+                    cFrm.gPara基本(10).lngFrom = gFrmプリント範囲.txt商品From.Text
+                    cFrm.gPara基本(10).lngTo = gFrmプリント範囲.txt商品From.Text
 
                 End If
             End If
@@ -361,17 +361,17 @@ Partial Public Class mFrmBK2401
         '-----------------------------------------------------------------------
         '⑪　バイヤーコード　一般コメント　②
         If gudt項目Data(11).mintFlag = 1 Then
-            If CLng(CType(gFrmプリント範囲.txt担当者From, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txt担当者To, TextBox).Text) >= 9999999999999 Then
+            If CLng(gFrmプリント範囲.txt担当者From.Text) = 0 And CLng(gFrmプリント範囲.txt担当者To.Text) >= 9999999999999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
                 cFrm.gPara基本(11).blnWhereFlag = True
                 If gudt項目Data(11).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(11).lngFrom = CType(gFrmプリント範囲.txt担当者From, TextBox).Text
-                    cFrm.gPara基本(11).lngTo = CType(gFrmプリント範囲.txt担当者To, TextBox).Text
+                    cFrm.gPara基本(11).lngFrom = gFrmプリント範囲.txt担当者From.Text
+                    cFrm.gPara基本(11).lngTo = gFrmプリント範囲.txt担当者To.Text
                 Else
-                    cFrm.gPara基本(11).lngFrom = CType(gFrmプリント範囲.txt担当者From, TextBox).Text
-                    cFrm.gPara基本(11).lngTo = CType(gFrmプリント範囲.txt担当者From, TextBox).Text
+                    cFrm.gPara基本(11).lngFrom = gFrmプリント範囲.txt担当者From.Text
+                    cFrm.gPara基本(11).lngTo = gFrmプリント範囲.txt担当者From.Text
 
                 End If
             End If
@@ -380,17 +380,17 @@ Partial Public Class mFrmBK2401
         '-----------------------------------------------------------------------
         '⑪　得意先コード　一般コメント
         If gudt項目Data(10).mintFlag = 1 Then
-            If CLng(CType(gFrmプリント範囲.txt得意先From, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txt得意先To, TextBox).Text) >= 9999999999999 Then
+            If CLng(gFrmプリント範囲.txt得意先From.Text) = 0 And CLng(gFrmプリント範囲.txt得意先To.Text) >= 9999999999999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
                 cFrm.gPara基本(12).blnWhereFlag = True
                 If gudt項目Data(10).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(12).lngFrom = CType(gFrmプリント範囲.txt得意先From, TextBox).Text
-                    cFrm.gPara基本(12).lngTo = CType(gFrmプリント範囲.txt得意先To, TextBox).Text
+                    cFrm.gPara基本(12).lngFrom = gFrmプリント範囲.txt得意先From.Text
+                    cFrm.gPara基本(12).lngTo = gFrmプリント範囲.txt得意先To.Text
                 Else
-                    cFrm.gPara基本(12).lngFrom = CType(gFrmプリント範囲.txt得意先From, TextBox).Text
-                    cFrm.gPara基本(12).lngTo = CType(gFrmプリント範囲.txt得意先From, TextBox).Text
+                    cFrm.gPara基本(12).lngFrom = gFrmプリント範囲.txt得意先From.Text
+                    cFrm.gPara基本(12).lngTo = gFrmプリント範囲.txt得意先From.Text
 
                 End If
             End If
@@ -398,17 +398,17 @@ Partial Public Class mFrmBK2401
         '-----------------------------------------------------------------------
         '⑫　レポート番号　一般コメント　③
         If gudt項目Data(14).mintFlag = 1 Then
-            If CLng(CType(gFrmプリント範囲.txtレポートFrom, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txtレポートTo, TextBox).Text) >= 9999 Then
+            If CLng(gFrmプリント範囲.txtレポートFrom.Text) = 0 And CLng(gFrmプリント範囲.txtレポートTo.Text) >= 9999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
                 cFrm.gPara基本(15).blnWhereFlag = True
                 If gudt項目Data(14).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(15).lngFrom = CType(gFrmプリント範囲.txtレポートFrom, TextBox).Text
-                    cFrm.gPara基本(15).lngTo = CType(gFrmプリント範囲.txtレポートTo, TextBox).Text
+                    cFrm.gPara基本(15).lngFrom = gFrmプリント範囲.txtレポートFrom.Text
+                    cFrm.gPara基本(15).lngTo = gFrmプリント範囲.txtレポートTo.Text
                 Else
-                    cFrm.gPara基本(15).lngFrom = CType(gFrmプリント範囲.txtレポートFrom, TextBox).Text
-                    cFrm.gPara基本(15).lngTo = CType(gFrmプリント範囲.txtレポートFrom, TextBox).Text
+                    cFrm.gPara基本(15).lngFrom = gFrmプリント範囲.txtレポートFrom.Text
+                    cFrm.gPara基本(15).lngTo = gFrmプリント範囲.txtレポートFrom.Text
 
                 End If
             End If
@@ -416,17 +416,17 @@ Partial Public Class mFrmBK2401
         '-----------------------------------------------------------------------
         '⑬　レジ番号　一般コメント　③　37127
         If gudt項目Data(15).mintFlag = 1 Then
-            If CLng(CType(gFrmプリント範囲.txtレジFrom, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txtレジTo, TextBox).Text) >= 9999 Then
+            If CLng(gFrmプリント範囲.txtレジFrom.Text) = 0 And CLng(gFrmプリント範囲.txtレジTo.Text) >= 9999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
                 cFrm.gPara基本(20).blnWhereFlag = True
                 If gudt項目Data(15).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(20).lngFrom = CType(gFrmプリント範囲.txtレジFrom, TextBox).Text
-                    cFrm.gPara基本(20).lngTo = CType(gFrmプリント範囲.txtレジTo, TextBox).Text
+                    cFrm.gPara基本(20).lngFrom = gFrmプリント範囲.txtレジFrom.Text
+                    cFrm.gPara基本(20).lngTo = gFrmプリント範囲.txtレジTo.Text
                 Else
-                    cFrm.gPara基本(20).lngFrom = CType(gFrmプリント範囲.txtレジFrom, TextBox).Text
-                    cFrm.gPara基本(20).lngTo = CType(gFrmプリント範囲.txtレジFrom, TextBox).Text
+                    cFrm.gPara基本(20).lngFrom = gFrmプリント範囲.txtレジFrom.Text
+                    cFrm.gPara基本(20).lngTo = gFrmプリント範囲.txtレジFrom.Text
 
                 End If
             End If
@@ -437,17 +437,17 @@ Partial Public Class mFrmBK2401
             ' Style codes are text. A blank From with To at or above fifteen z's leaves the
             ' filter off. The range itself goes to gstrHINBANFrom and gstrHINBANTo, and
             ' parameter 26 carries only the flag.
-            If CType(gFrmプリント範囲.txt品番From, TextBox).Text.Trim = "" And CType(gFrmプリント範囲.txt品番to, TextBox).Text >= "zzzzzzzzzzzzzzz" Then
+            If gFrmプリント範囲.txt品番From.Text.Trim = "" And gFrmプリント範囲.txt品番to.Text >= "zzzzzzzzzzzzzzz" Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
                 cFrm.gPara基本(26).blnWhereFlag = True
                 If gudt項目Data(16).mintToTxtFlag = 1 Then
-                    cFrm.gstrHINBANFrom = CType(gFrmプリント範囲.txt品番From, TextBox).Text
-                    cFrm.gstrHINBANTo = CType(gFrmプリント範囲.txt品番to, TextBox).Text
+                    cFrm.gstrHINBANFrom = gFrmプリント範囲.txt品番From.Text
+                    cFrm.gstrHINBANTo = gFrmプリント範囲.txt品番to.Text
                 Else
-                    cFrm.gstrHINBANFrom = CType(gFrmプリント範囲.txt品番From, TextBox).Text
-                    cFrm.gstrHINBANTo = CType(gFrmプリント範囲.txt品番From, TextBox).Text
+                    cFrm.gstrHINBANFrom = gFrmプリント範囲.txt品番From.Text
+                    cFrm.gstrHINBANTo = gFrmプリント範囲.txt品番From.Text
 
                 End If
             End If
@@ -456,17 +456,17 @@ Partial Public Class mFrmBK2401
         '⑨　カラー
         If gudt項目Data(17).mintFlag = 1 Then
 
-            If CLng(CType(gFrmプリント範囲.txtカラーFrom, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txtカラーTo, TextBox).Text) >= 999 Then
+            If CLng(gFrmプリント範囲.txtカラーFrom.Text) = 0 And CLng(gFrmプリント範囲.txtカラーTo.Text) >= 999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
                 cFrm.gPara基本(27).blnWhereFlag = True
                 If gudt項目Data(17).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(27).lngFrom = CType(gFrmプリント範囲.txtカラーFrom, TextBox).Text
-                    cFrm.gPara基本(27).lngTo = CType(gFrmプリント範囲.txtカラーTo, TextBox).Text
+                    cFrm.gPara基本(27).lngFrom = gFrmプリント範囲.txtカラーFrom.Text
+                    cFrm.gPara基本(27).lngTo = gFrmプリント範囲.txtカラーTo.Text
                 Else
-                    cFrm.gPara基本(27).lngFrom = CType(gFrmプリント範囲.txtカラーFrom, TextBox).Text
-                    cFrm.gPara基本(27).lngTo = CType(gFrmプリント範囲.txtカラーFrom, TextBox).Text
+                    cFrm.gPara基本(27).lngFrom = gFrmプリント範囲.txtカラーFrom.Text
+                    cFrm.gPara基本(27).lngTo = gFrmプリント範囲.txtカラーFrom.Text
 
                 End If
             End If
@@ -475,17 +475,17 @@ Partial Public Class mFrmBK2401
         '⑨　サイズ
         If gudt項目Data(18).mintFlag = 1 Then
 
-            If CLng(CType(gFrmプリント範囲.txtサイズFrom, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txtサイズTo, TextBox).Text) >= 999 Then
+            If CLng(gFrmプリント範囲.txtサイズFrom.Text) = 0 And CLng(gFrmプリント範囲.txtサイズTo.Text) >= 999 Then
                 'どちらも未入力、または全てが入力された場合指定なしとする
 
             Else
                 cFrm.gPara基本(28).blnWhereFlag = True
                 If gudt項目Data(18).mintToTxtFlag = 1 Then
-                    cFrm.gPara基本(28).lngFrom = CType(gFrmプリント範囲.txtサイズFrom, TextBox).Text
-                    cFrm.gPara基本(28).lngTo = CType(gFrmプリント範囲.txtサイズTo, TextBox).Text
+                    cFrm.gPara基本(28).lngFrom = gFrmプリント範囲.txtサイズFrom.Text
+                    cFrm.gPara基本(28).lngTo = gFrmプリント範囲.txtサイズTo.Text
                 Else
-                    cFrm.gPara基本(28).lngFrom = CType(gFrmプリント範囲.txtサイズFrom, TextBox).Text
-                    cFrm.gPara基本(28).lngTo = CType(gFrmプリント範囲.txtサイズFrom, TextBox).Text
+                    cFrm.gPara基本(28).lngFrom = gFrmプリント範囲.txtサイズFrom.Text
+                    cFrm.gPara基本(28).lngTo = gFrmプリント範囲.txtサイズFrom.Text
 
                 End If
             End If
@@ -497,17 +497,17 @@ Partial Public Class mFrmBK2401
                 Call sub季節_範囲_To_集計()
 
             Else
-                If CLng(CType(gFrmプリント範囲.txt季節From, TextBox).Text) = 0 And CLng(CType(gFrmプリント範囲.txt季節To, TextBox).Text) >= 999 Then
+                If CLng(gFrmプリント範囲.txt季節From.Text) = 0 And CLng(gFrmプリント範囲.txt季節To.Text) >= 999 Then
                     'どちらも未入力、または全てが入力された場合指定なしとする
 
                 Else
                     cFrm.gPara基本(29).blnWhereFlag = True
                     If gudt項目Data(19).mintToTxtFlag = 1 Then
-                        cFrm.gPara基本(29).lngFrom = CType(gFrmプリント範囲.txt季節From, TextBox).Text
-                        cFrm.gPara基本(29).lngTo = CType(gFrmプリント範囲.txt季節To, TextBox).Text
+                        cFrm.gPara基本(29).lngFrom = gFrmプリント範囲.txt季節From.Text
+                        cFrm.gPara基本(29).lngTo = gFrmプリント範囲.txt季節To.Text
                     Else
-                        cFrm.gPara基本(29).lngFrom = CType(gFrmプリント範囲.txt季節From, TextBox).Text
-                        cFrm.gPara基本(29).lngTo = CType(gFrmプリント範囲.txt季節From, TextBox).Text
+                        cFrm.gPara基本(29).lngFrom = gFrmプリント範囲.txt季節From.Text
+                        cFrm.gPara基本(29).lngTo = gFrmプリント範囲.txt季節From.Text
 
                     End If
                 End If
