@@ -129,11 +129,9 @@ Partial Public Class mFrmBK2401
     'ＣＳＶ出力(データ行)
     Private Function fncCSV_Write_Item() As Boolean
         Dim strData As String = ""
-        Dim dcm期首在庫, dcm期末在庫, dcm売上計 As Decimal
+        Dim dcm期首在庫, dcm売上計 As Decimal
         Dim dcmAVE在庫, reitu As Decimal
 
-        '20130315
-        Dim maxRec As Integer = gdtbMain.Columns.Count
 
         '処理中件数表示処理
         Dim intRecCnt As Integer = 0

@@ -124,7 +124,6 @@ Partial Public Class mFrmBK2401
     Private Function fnc実行条件チェック() As Boolean
 
         Dim blnRtn As Boolean
-        Dim intRtn As Integer
         Dim intDate As Integer
         Dim intEndDate As Integer
         blnRtn = True
@@ -319,7 +318,6 @@ Partial Public Class mFrmBK2401
 
     Private Sub subＣＳＶ書出処理()
 
-        Dim strTempFileName As String
         Dim intCSV_Status As Integer
 
         If gobjCommDB.FncGET_MSG(26, 26) Then
@@ -339,7 +337,6 @@ Partial Public Class mFrmBK2401
         gobjCommDB.mstrCSV_Write_Filter = "CSVファイル(*.csv)|*.CSV"
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
         gobjCommDB.pfcCSV_Write_Main()
-        strTempFileName = gobjCommDB.mstrCSV_Write_File_Name
         intCSV_Status = gobjCommDB.mintCSV_Write_Status
 
         ' Status 0 continues. Status 1 shows message 21, status 2 shows message 22, and any other

@@ -235,7 +235,6 @@ Partial Public Class mFrmBK2401
     '処理説明：PDFファイルの書出し先を取得し、結果をメッセージ表示する
     '**********************************************************************
     Private Function subPDFFile_Out() As Integer
-        Dim strFile_Name As String
         Dim Retn_Status As Integer
 
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
@@ -246,8 +245,6 @@ Partial Public Class mFrmBK2401
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
 
         gobjCommDB.pfcCSV_Write_Main()
-
-        strFile_Name = gobjCommDB.mstrCSV_Write_File_Name
 
         ' The status is returned unchanged, so the caller decides from it whether the export goes
         ' ahead.

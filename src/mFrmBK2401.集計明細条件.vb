@@ -141,7 +141,6 @@ Partial Public Class mFrmBK2401
     ''' after this.
     ''' </summary>
     Private Sub sub集計明細_共通項目作成()
-        Dim intCnt As Integer
         Dim cFrm As Frm集計明細.mFrm集計明細
 
         cFrm = gFrm集計明細
