@@ -22,17 +22,17 @@ Public Class FrmBK2401_設定
 
         '画面遷移キー設定
         CntFP.mcntFPintF_FUNC(0) = True
-        CntFP.mcntFPintF_FUNC(1) = True
-        CntFP.mcntFPstrL_NAME(1) = "F1"
-        CntFP.mcntFPstrB_NAME(1) = "終了"
-        CntFP.mcntFPcolBColor(1) = System.Drawing.Color.LightCoral
-        CntFP.mcntFPcolFColor(1) = System.Drawing.Color.Black
+        CntFP.mcntFPintF_FUNC(F終了) = True
+        CntFP.mcntFPstrL_NAME(F終了) = "F1"
+        CntFP.mcntFPstrB_NAME(F終了) = "終了"
+        CntFP.mcntFPcolBColor(F終了) = System.Drawing.Color.LightCoral
+        CntFP.mcntFPcolFColor(F終了) = System.Drawing.Color.Black
 
-        CntFP.mcntFPintF_FUNC(3) = True
-        CntFP.mcntFPstrL_NAME(3) = "F3"
-        CntFP.mcntFPstrB_NAME(3) = "中止"
-        CntFP.mcntFPcolBColor(3) = System.Drawing.Color.LightPink
-        CntFP.mcntFPcolFColor(3) = System.Drawing.Color.Red
+        CntFP.mcntFPintF_FUNC(F中止) = True
+        CntFP.mcntFPstrL_NAME(F中止) = "F3"
+        CntFP.mcntFPstrB_NAME(F中止) = "中止"
+        CntFP.mcntFPcolBColor(F中止) = System.Drawing.Color.LightPink
+        CntFP.mcntFPcolFColor(F中止) = System.Drawing.Color.Red
 
         ' F実行 is 12, so these lines fill slot 12 of the footer arrays, the same slot the F12 key
         ' maps to.
@@ -76,7 +76,7 @@ Public Class FrmBK2401_設定
     '**********************************************************************
     Private Sub FrmBK2401_設定_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         'F1〜F12実行
-        If e.KeyCode >= 112 And e.KeyCode <= 123 Then CntFP.cntFkey_Down_Chk(e.KeyCode - 111)
+        If e.KeyCode >= Keys.F1 And e.KeyCode <= Keys.F12 Then CntFP.cntFkey_Down_Chk(e.KeyCode - Keys.F1 + 1)
     End Sub
 #End Region
 
