@@ -59,7 +59,7 @@ Partial Public Class mFrmRptPrint
                 Else
                     Dim Pname As String
                     ' Names are compared as exact strings against the installed printers. If
-                    ' nothing matches, the block at 245 falls back to printing through the dialog.
+                    ' nothing matches, the block below falls back to printing through the dialog.
                     For Each Pname In _
                       System.Drawing.Printing.PrinterSettings.InstalledPrinters
                         If Pname = gstrIniプリンター Then
@@ -151,8 +151,8 @@ Partial Public Class mFrmRptPrint
             .Id = 333
         End With
 
-        ' Index 20 must not exceed the tool count left after the two removals. The insert at 328
-        ' comes before it and pushes this button to index 21.
+        ' Index 20 must not exceed the tool count left after the two removals. The insert at index 2
+        ' below comes before it and pushes this button to index 21.
         Viewer1.Toolbar.Tools.Insert(20, btnPrint)
         '戻る
         Dim btnModoru As New DataDynamics.ActiveReports.Toolbar.Button()
@@ -191,7 +191,7 @@ Partial Public Class mFrmRptPrint
         Me.Refresh()
         Dim dlgPrint As New PrintDialog()
         ' The dialog edits the same Printer object the document prints with, so the choices made
-        ' in the dialog take effect at 368.
+        ' in the dialog take effect when it prints below.
         dlgPrint.Document = Viewer1.Document.Printer
 
         dlgPrint.AllowPrintToFile = False
